@@ -10,7 +10,7 @@ PGVER=$(ls /etc/postgresql 2>/dev/null | sort -n | tail -1 || true)
 install() {
     apt-get update
     DEBIAN_FRONTEND=noninteractive apt-get install -y --no-install-recommends \
-        mono-runtime libmono-system-web4.0-cil libmono-system-web-extensions4.0-cil \
+        mono-runtime mono-devel libmono-system-web4.0-cil libmono-system-web-extensions4.0-cil \
         libmono-system-drawing4.0-cil libmono-system-web-services4.0-cil libmono-microsoft-visualbasic10.0-cil \
         libgdiplus mono-fastcgi-server4 nginx postgresql libjs-jquery binutils-mingw-w64-x86-64 cpp
     dotnet restore "$SRC/App.vbproj"
