@@ -54,6 +54,7 @@ start() {
 }
 
 run_tests() {
+    mkdir -p "$RUN" && exec 9>"$RUN/test.lock" && flock 9
     dotnet build "$SRC/App.vbproj" -nologo -v q
     dotnet build "$ROOT/tests/Tests.vbproj" -nologo -v q
     start
