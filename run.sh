@@ -21,9 +21,9 @@ load_database() {
     PGVER=$(ls /etc/postgresql | sort -n | tail -1)
     pg_ctlcluster "$PGVER" main start 2>/dev/null || true
     for i in $(seq 30); do runuser -u postgres -- pg_isready -q -h 127.0.0.1 && break; sleep 1; done
-    runuser -u postgres -- psql -q -c "DROP DATABASE IF EXISTS hospital WITH (FORCE)" \
-        -c "DROP ROLE IF EXISTS hospital" -c "CREATE ROLE hospital LOGIN PASSWORD 'hospital'" \
-        -c "CREATE DATABASE hospital OWNER hospital"
+    runuser -u postgres -- psql -tAc "SELECT 1 FROM pg_roles WHERE rolname = 'hospital'" | grep -q 1 ||
+        runuser -u postgres -- psql -q -c "CREATE ROLE hospital LOGIN PASSWORD 'hospital'"
+    runuser -u postgres -- psql -q -c "DROP DATABASE IF EXISTS hospital WITH (FORCE)" -c "CREATE DATABASE hospital OWNER hospital"
     local files=("$SRC/Domain/Schema.sql")
     for f in "$SRC"/Domain/*.sql "$ROOT"/stubs/data/*.sql; do [ "$f" = "$SRC/Domain/Schema.sql" ] || files+=("$f"); done
     for f in "${files[@]}"; do
