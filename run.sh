@@ -33,8 +33,7 @@ load_database() {
 
 stop() {
     [ -f "$RUN/nginx.pid" ] && nginx -c "$RUN/nginx.conf" -s stop 2>/dev/null || true
-    [ -f "$RUN/fastcgi.pid" ] && kill "$(cat "$RUN/fastcgi.pid")" 2>/dev/null || true
-    rm -f "$RUN/fastcgi.pid"
+    pkill -f "socket=tcp:127.0.0.1:9000" 2>/dev/null || true
     sleep 1
 }
 
@@ -45,11 +44,10 @@ start() {
     mkdir -p "$RUN/tmp" "$SRC/Logs" "$SRC/Documents/Temp"
     sed -e "s|@RUN@|$RUN|g" -e "s|@SRC@|$SRC|g" -e "s|@PORT@|$PORT|g" "$ROOT/nginx.conf" > "$RUN/nginx.conf"
     MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:"$SRC" /socket=tcp:127.0.0.1:9000 \
-        > "$RUN/fastcgi.log" 2>&1 &
-    echo $! > "$RUN/fastcgi.pid"
-    nginx -c "$RUN/nginx.conf"
+        > "$RUN/fastcgi.log" 2>&1 9>&- &
+    nginx -c "$RUN/nginx.conf" 9>&-
     local url="http://127.0.0.1:$PORT/PR/PatientRecord.aspx?pt_no=PT1001&VisitNo=1&DoCode=D1&VisitDate=$(date +%d/%m/%Y)"
-    for i in $(seq 60); do curl -s -o /dev/null "http://127.0.0.1:$PORT/Login.aspx" && break; sleep 1; done
+    for i in $(seq 60); do curl -sf -o /dev/null "http://127.0.0.1:$PORT/Login.aspx" && break; sleep 1; done
     echo "Open: http://127.0.0.1:$PORT/Login.aspx?UserCode=U1&ReturnUrl=$(printf %s "${url#http://127.0.0.1:$PORT}" | sed -e 's/?/%3F/' -e 's/&/%26/g' -e 's|/|%2F|g' -e 's/=/%3D/g')"
 }
 
