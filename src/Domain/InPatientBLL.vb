@@ -8,7 +8,7 @@ Namespace Cylaza.Sysatro.CAS.Domain
                 "SELECT v.vsd_date AS VisitDateTime, v.emergency AS EmergencyVisit, d.restricted_ts AS RestrictedDoc, v.do_code AS DoCode," &
                 " d.doc_name AS DoctorName, v.vsc_slno AS VisitSlNo, v.mh_code AS MhCode" &
                 " FROM op_visit v JOIN doctor d ON d.do_code = v.do_code WHERE v.pt_no = ANY(@p0) ORDER BY v.vsd_date DESC",
-                ClassDbFunctions.SplitPatientNumbers(ptNos))
+                CObj(ClassDbFunctions.SplitPatientNumbers(ptNos)))
         End Function
 
         ''' <summary>The consultation (Opn_key) of one visit of the patient with the doctor.</summary>

@@ -5,7 +5,7 @@ Namespace Cylaza.Sysatro.CAS.Domain
             Return New ClassDbFunctions().GetDataTable(
                 "SELECT v.pt_no AS PatientNo, v.vsc_slno AS VisitSlNo, v.do_code AS DoCode, v.vsd_date AS VisitDate, v.opn_key," &
                 " d.doc_name AS Doctor, v.opc_disposal FROM op_visit v JOIN doctor d ON d.do_code = v.do_code" &
-                " WHERE v.pt_no = ANY(@p0) ORDER BY v.vsd_date DESC", ClassDbFunctions.SplitPatientNumbers(ptNos))
+                " WHERE v.pt_no = ANY(@p0) ORDER BY v.vsd_date DESC", CObj(ClassDbFunctions.SplitPatientNumbers(ptNos)))
         End Function
 
         ''' <summary>The admission histories taken from the patient (opip "OP": at OP visits).</summary>
