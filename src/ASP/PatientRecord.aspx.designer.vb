@@ -306,7 +306,7 @@ Namespace ASP
             DivRemarks = ctrl
             ctrl.TemplateControl = Me
             ctrl.ID = "DivRemarks"
-            CType(ctrl, System.Web.UI.IAttributeAccessor).SetAttribute("style", "width: 100%")
+            CType(ctrl, System.Web.UI.IAttributeAccessor).SetAttribute("style", "width: 100%;")
             Dim remarksBox As System.Web.UI.HtmlControls.HtmlTextArea
             Dim saveButton As System.Web.UI.HtmlControls.HtmlInputButton
             Dim parser As System.Web.UI.IParserAccessor = ctrl
