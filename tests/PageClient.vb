@@ -10,7 +10,7 @@ Imports System.Web
 ''' </summary>
 Public Class PageClient
     Public Const Site As String = "http://127.0.0.1:8080/"
-    Public Const LogFile As String = "../src/Logs/PatientRecord.log"
+    Public Shared ReadOnly LogFile As String = Path.Combine(Path.GetDirectoryName(GetType(PageClient).Assembly.Location), "../../src/Logs/PatientRecord.log")
 
     Private ReadOnly cookies As New CookieContainer()
     Public Property Html As String = ""

@@ -168,8 +168,6 @@ Public Class PatientHeaderTests
         client.Get(PageClient.Site & "PR/PatientRecord.aspx?VisitNo=1&DoCode=D1&" & probe)
         Assert.Equal(Net.HttpStatusCode.OK, client.Status)
         Assert.Equal("", Text(client.Html, "lblPatientId").Trim())
-        ' The runner's working directory is tests/bin, where PageClient.LogFile does not lead to the site's log.
-        Dim log As String = Path.Combine(Path.GetDirectoryName(GetType(PageClient).Assembly.Location), "../../src/Logs/PatientRecord.log")
-        Assert.Contains(File.ReadAllLines(log), Function(line) line.Contains("Method : LoadPatientInfo") AndAlso line.Contains(probe))
+        Assert.Contains(File.ReadAllLines(PageClient.LogFile), Function(line) line.Contains("Method : LoadPatientInfo") AndAlso line.Contains(probe))
     End Sub
 End Class
