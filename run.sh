@@ -57,8 +57,10 @@ run_tests() {
     dotnet build "$ROOT/tests/Tests.vbproj" -nologo -v q
     start
     local rc=0
-    local runner=$(ls ~/.nuget/packages/xunit.runner.console/*/tools/net48/xunit.console.exe | tail -1)
-    mono "$runner" "$ROOT/tests/bin/Tests.dll" -noappdomain "$@" | tee "$RUN/xunit.txt" || rc=$?
+    # The runner, beside the tests, reads the tests' App.config as its own (the connection string).
+    cp "$(dirname "$(ls ~/.nuget/packages/xunit.runner.console/*/tools/net48/xunit.console.exe | tail -1)")"/* "$ROOT/tests/bin/"
+    cp "$ROOT/tests/App.config" "$ROOT/tests/bin/xunit.console.exe.config"
+    mono "$ROOT/tests/bin/xunit.console.exe" "$ROOT/tests/bin/Tests.dll" -noappdomain "$@" | tee "$RUN/xunit.txt" || rc=$?
     stop
     grep -E "Total: [0-9]+" "$RUN/xunit.txt" | tail -1 | sed -E 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+), Skipped: ([0-9]+).*/\1 \2 \3 \4/' |
         { read -r total errors failed skipped; echo "tests: $((total - errors - failed - skipped)) passed, $((failed + errors)) failed, $skipped skipped"; }

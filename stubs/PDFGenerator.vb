@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports iTextSharp.text
 Imports iTextSharp.text.pdf
 Imports iTextSharp.text.html.simpleparser
@@ -15,10 +16,16 @@ Namespace Cylaza.Sysatro.PdfGenerator
         Public Function GeneratePdfDocumentAsByte(ByVal a As Boolean) As Byte()
             Dim props As New System.util.NullValueDictionary(Of String, Object)
             props("img_provider") = Me
+            ' This port of HtmlWorker takes a heading's size index for points and a font-size in % for points: give them in points.
+            Dim style As New StyleSheet
+            For h As Integer = 1 To 6
+                style.LoadTagStyle("h" & h, "size", ChainedProperties.FontSizes(6 - h).ToString())
+            Next
+            Dim html As String = Regex.Replace(SourceHtmlString, "font-size:\s*(\d+)%", Function(m) "font-size:" & CInt(m.Groups(1).Value) * 12 \ 100 & "pt")
             Return Write(Sub(doc, stream)
                              PdfWriter.GetInstance(doc, stream)
                              doc.Open()
-                             For Each element As IElement In HtmlWorker.ParseToList(New StringReader(SourceHtmlString), Nothing, props)
+                             For Each element As IElement In HtmlWorker.ParseToList(New StringReader(html), style, props)
                                  doc.Add(element)
                              Next
                          End Sub)

@@ -18,12 +18,8 @@ Public Class PatientHeaderTests
         Return If(m.Success, HttpUtility.HtmlDecode(m.Groups(1).Value), Nothing)
     End Function
 
-    ''' <summary>Runs SQL on the sample database (the runner does not read App.config, so ClassDbFunctions cannot).</summary>
     Private Shared Sub Sql(ByVal text As String)
-        Using conn As New Npgsql.NpgsqlConnection("Host=127.0.0.1;Database=hospital;Username=hospital;Password=hospital")
-            conn.Open()
-            Call New Npgsql.NpgsqlCommand(text, conn).ExecuteNonQuery()
-        End Using
+        Call New ClassDbFunctions().ExecuteNonQuery(text)
     End Sub
 
     <Fact>
