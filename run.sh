@@ -11,7 +11,7 @@ install() {
     apt-get update
     DEBIAN_FRONTEND=noninteractive apt-get install -y --no-install-recommends \
         mono-runtime mono-devel libmono-system-web4.0-cil libmono-system-web-extensions4.0-cil \
-        libmono-system-drawing4.0-cil libmono-system-web-services4.0-cil libmono-microsoft-visualbasic10.0-cil \
+        libmono-system-drawing4.0-cil libmono-system-web-services4.0-cil \
         libgdiplus mono-fastcgi-server4 nginx postgresql libjs-jquery binutils-mingw-w64-x86-64 cpp
     dotnet restore "$SRC/App.vbproj"
     dotnet restore "$ROOT/tests/Tests.vbproj"
