@@ -41,7 +41,8 @@ Namespace Cylaza.Sysatro.CAS.Domain
 
         ''' <summary>
         ''' The page joins related patient numbers as P1','P2 for an IN list; this splits them
-        ''' back into an array, to be passed as one parameter and compared with = ANY(@pN).
+        ''' back into an array, to be passed as one parameter, CObj(...) so that the ParamArray does
+        ''' not spread it, and compared with = ANY(@pN).
         ''' </summary>
         Public Shared Function SplitPatientNumbers(ByVal ptNos As String) As String()
             Return (ptNos & "").Split(New String() {"','"}, StringSplitOptions.RemoveEmptyEntries)
