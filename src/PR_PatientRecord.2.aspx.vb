@@ -58,6 +58,7 @@ Partial Class PR_PatientRecord
                 objOpConsultDto = objOpConsultBll.GetOpConsultation(objOpConsultDto.OpnKey)
                 objCriteria.Add("DoCode", "=", objOpConsultDto.DoctorCode.Trim(), "")
                 objDocs = objDoctorBll.Retrieve(objCriteria)
+                objDoctorSettingsDto = objSettingsBLL.GetDoctorSettings(objDocs(0).DoCode)
 
                 If objDt.Rows.Count > 0 Then
                     objGen1.HospitalInformation(RespStr, System.Web.HttpContext.Current.Session("HoCode"))
@@ -124,7 +125,6 @@ Partial Class PR_PatientRecord
                         RespStr = RespStr.Replace("[Sign]", "")
                     End If
                     RespStr = RespStr.Replace("[Nurse]", "")
-                    objDoctorSettingsDto = objSettingsBLL.GetDoctorSettings(objDocs(0).DoCode)
                     docSpeciality = objDoctorSettingsDto.DefaultDocLabel
                     If docSpeciality.Length <= 0 Then docSpeciality = "Doctor"
                     If objDoctorSettingsDto.HideTreatmentSummHospitalHead = "Y" Then

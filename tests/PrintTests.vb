@@ -35,6 +35,8 @@ Public Class PrintTests
         Assert.Contains("Contusion of the left knee", text)
         Assert.Contains("Diclofenac gel 1%", text)
         Assert.Contains("X-Ray Left Knee AP/Lateral", text)
+        ' Each slip heads its doctor with that doctor's own consult type.
+        Assert.Equal(2, text.Split({"Consultant Physician"}, StringSplitOptions.None).Length - 1)
     End Sub
 
     <Fact>
