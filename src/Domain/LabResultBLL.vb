@@ -1,13 +1,13 @@
 Namespace Cylaza.Sysatro.CAS.Domain
     Public Class LabResultBLL
-        ''' <summary>The patient's (a2) lab results from a5 to a6 (dd/MM/yyyy) as an HTML table; "" without any.</summary>
-        Public Function LoadLabResult(ByVal a1 As String, ByVal a2 As String, ByVal a3 As String, ByVal a4 As String, ByVal a5 As String, ByVal a6 As String, ByVal a7 As String, ByVal a8 As String, ByVal a9 As String, ByVal a10 As String, ByVal a11 As String, ByVal a12 As String, ByVal a13 As String, ByVal a14 As String, ByVal a15 As String, ByVal a16 As String, ByVal a17 As String, ByVal a18 As String, ByVal a19 As String, ByVal a20 As String, ByVal a21 As Boolean, ByVal a22 As Boolean, ByVal a23 As String, ByVal a24 As String, ByVal a25 As String, ByVal a26 As String) As String
-            Return Results("test_name AS ""Test"", result AS ""Result"", unit AS ""Unit"", normal_range AS ""Normal Range"" FROM lab_result WHERE pt_no", a2, a5, a6)
+        ''' <summary>The patient's lab results from fromDate to toDate (dd/MM/yyyy) as an HTML table; "" without any.</summary>
+        Public Function LoadLabResult(ByVal a1 As String, ByVal ptNo As String, ByVal a3 As String, ByVal a4 As String, ByVal fromDate As String, ByVal toDate As String, ByVal a7 As String, ByVal a8 As String, ByVal a9 As String, ByVal a10 As String, ByVal a11 As String, ByVal a12 As String, ByVal a13 As String, ByVal a14 As String, ByVal a15 As String, ByVal a16 As String, ByVal a17 As String, ByVal a18 As String, ByVal a19 As String, ByVal a20 As String, ByVal a21 As Boolean, ByVal a22 As Boolean, ByVal a23 As String, ByVal a24 As String, ByVal a25 As String, ByVal a26 As String) As String
+            Return Results("test_name AS ""Test"", result AS ""Result"", unit AS ""Unit"", normal_range AS ""Normal Range"" FROM lab_result WHERE pt_no", ptNo, fromDate, toDate)
         End Function
 
-        ''' <summary>The doctor's (a1) radiology results from a4 to a5 (dd/MM/yyyy) as an HTML table; "" without any.</summary>
-        Public Function LoadRadiologyResult(ByVal a1 As String, ByVal a2 As String, ByVal a3 As String, ByVal a4 As String, ByVal a5 As String, ByVal a6 As String, ByVal a7 As String, ByVal a8 As String, ByVal a9 As String, ByVal a10 As String, ByVal a11 As String, ByVal a12 As String, ByVal a13 As String, ByVal a14 As String) As String
-            Return Results("study_name AS ""Study"", report AS ""Report"" FROM radiology_result WHERE do_code", a1, a4, a5)
+        ''' <summary>The doctor's radiology results from fromDate to toDate (dd/MM/yyyy) as an HTML table; "" without any.</summary>
+        Public Function LoadRadiologyResult(ByVal doCode As String, ByVal a2 As String, ByVal a3 As String, ByVal fromDate As String, ByVal toDate As String, ByVal a6 As String, ByVal a7 As String, ByVal a8 As String, ByVal a9 As String, ByVal a10 As String, ByVal a11 As String, ByVal a12 As String, ByVal a13 As String, ByVal a14 As String) As String
+            Return Results("study_name AS ""Study"", report AS ""Report"" FROM radiology_result WHERE do_code", doCode, fromDate, toDate)
         End Function
 
         Private Function Results(ByVal columnsFromWhere As String, ByVal key As String, ByVal fromDate As String, ByVal toDate As String) As String

@@ -1,5 +1,5 @@
 Namespace Cylaza.Sysatro.CAS.Domain
-    Partial Public Class SettingsBLL
+    Public Class SettingsBLL
         ''' <summary>The site's settings (the one row of hospital_settings).</summary>
         Public Function GetHospitalSettings() As HospitalSettingsDto
             Dim r As DataRow = New ClassDbFunctions().GetDataTable("SELECT * FROM hospital_settings LIMIT 1").Rows(0)
@@ -15,6 +15,11 @@ Namespace Cylaza.Sysatro.CAS.Domain
             Return New DoctorSettingsDto With {.FixedConsultPanel = r("fixed_consult_panel"),
                 .HideTreatmentSummHospitalHead = r("hide_treatment_summ_hosp_head"), .HideTreatmentSummDrHead = r("hide_treatment_summ_dr_head"),
                 .DrConsultType = r("dr_consult_type").ToString(), .DefaultDocLabel = r("default_doc_label").ToString()}
+        End Function
+
+        ''' <summary>The fields of the diabetic passport.</summary>
+        Public Function GetDiabeticPassportSettings() As DataTable
+            Return New ClassDbFunctions().GetDataTable("SELECT fld_name, fld_label FROM diabetic_passport_setting ORDER BY sort_order")
         End Function
     End Class
 End Namespace
