@@ -19,7 +19,7 @@ install() {
 
 load_database() {
     PGVER=$(ls /etc/postgresql | sort -n | tail -1)
-    pg_ctlcluster "$PGVER" main start 2>/dev/null || true
+    pg_ctlcluster "$PGVER" main start 2>/dev/null 9>&- || true
     for i in $(seq 30); do runuser -u postgres -- pg_isready -q -h 127.0.0.1 && break; sleep 1; done
     runuser -u postgres -- psql -tAc "SELECT 1 FROM pg_roles WHERE rolname = 'hospital'" | grep -q 1 ||
         runuser -u postgres -- psql -q -c "CREATE ROLE hospital LOGIN PASSWORD 'hospital'"
@@ -33,7 +33,8 @@ load_database() {
 
 stop() {
     [ -f "$RUN/nginx.pid" ] && nginx -c "$RUN/nginx.conf" -s stop 2>/dev/null || true
-    pkill -f "socket=tcp:127.0.0.1:9000" 2>/dev/null || true
+    [ -f "$RUN/fastcgi.pid" ] && kill "$(cat "$RUN/fastcgi.pid")" 2>/dev/null || true
+    rm -f "$RUN/fastcgi.pid"
     sleep 1
 }
 
@@ -45,6 +46,7 @@ start() {
     sed -e "s|@RUN@|$RUN|g" -e "s|@SRC@|$SRC|g" -e "s|@PORT@|$PORT|g" "$ROOT/nginx.conf" > "$RUN/nginx.conf"
     MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:"$SRC" /socket=tcp:127.0.0.1:9000 \
         > "$RUN/fastcgi.log" 2>&1 9>&- &
+    echo $! > "$RUN/fastcgi.pid"
     nginx -c "$RUN/nginx.conf" 9>&-
     local url="http://127.0.0.1:$PORT/PR/PatientRecord.aspx?pt_no=PT1001&VisitNo=1&DoCode=D1&VisitDate=$(date +%d/%m/%Y)"
     for i in $(seq 60); do curl -sf -o /dev/null "http://127.0.0.1:$PORT/Login.aspx" && break; sleep 1; done
