@@ -115,11 +115,12 @@ Partial Class PR_PatientRecord
                                 If IsValidImage(signImage) Then
                                     signatureStream = New IO.MemoryStream(signImage)
                                     signatureImage = New System.Web.UI.HtmlControls.HtmlImage
-                                    imgSig = "data:image//png;base64," & Convert.ToBase64String(signatureStream.ToArray(), 0, signatureStream.ToArray.Length)
+                                    imgSig = "data:image/png;base64," & Convert.ToBase64String(signatureStream.ToArray(), 0, signatureStream.ToArray.Length)
                                     RespStr = RespStr.Replace("[Sign]", "<span> <img src='" + imgSig + "' alt=''/></span>")
                                 End If
                             End If
                         End If
+                        RespStr = RespStr.Replace("[Sign]", "")
                     Else
                         RespStr = RespStr.Replace("[DoCode]", "")
                         RespStr = RespStr.Replace("[Sign]", "")

@@ -127,7 +127,7 @@ Partial Public Class PR_PatientRecord
         Dim _GenFun As New GenFunction
         Try
             Using ms = New MemoryStream(bytes)
-                System.Drawing.Image.FromStream(ms)
+                System.Drawing.Image.FromStream(ms).Dispose()
             End Using
         Catch ex As ArgumentException
             _GenFun.AddToLogFile("Method Name : " + MethodBase.GetCurrentMethod().Name() + " , Exception Name: " + ex.Message() + " Exception Source : " + ex.Source(), Nothing, "", "")

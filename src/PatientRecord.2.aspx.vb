@@ -171,10 +171,10 @@ Partial Class PR_PatientRecord
                                                                 ' only in data-restrict. For a restricted visit the
                                                                 ' value comes from CheckRestrictedStatus for the
                                                                 ' visit's doctor.
-                                                                If drOPCount("RestrictedDoc") = "Y" And can_view_restrict_ts = False Then
+                                                                If IIf(IsDBNull(drOPCount("RestrictedDoc")), "N", drOPCount("RestrictedDoc")) = "Y" And can_view_restrict_ts = False Then
                                                                     sb_MenuHTML.AppendLine("<li data-restrict='" & CheckRestrictedStatus(drOPCount("DoCode")) & "' data-url='../EMR/TeatmentSummaryPrint.aspx?VisitNo=" & drOPCount("VisitSlNo") & "&DoCode=" & drOPCount("DoCode") & "&pt_no=" & HtmlAttr(Request("Pt_No")) _
                                                                                                   & "&VisitDateTime=" & If(IsDBNull(drOPCount("VisitDateTime")) = False, genFun.GetDateString(drOPCount("VisitDateTime"), "dd/MM/yyyy hh:mm:ss tt"), "") & "&VisitDate=" & If(IsDBNull(drOPCount("VisitDateTime")) = False, genFun.GetDateString(drOPCount("VisitDateTime"), "dd/MM/yyyy"), "") & "&opn_key=" & dt_OP.Rows(0)("OPN_KEY") & "&mode=PR&" & str_op_val & "'>")
-                                                                ElseIf drOPCount("RestrictedDoc") = "Y" And can_view_restrict_ts = True Then
+                                                                ElseIf IIf(IsDBNull(drOPCount("RestrictedDoc")), "N", drOPCount("RestrictedDoc")) = "Y" And can_view_restrict_ts = True Then
                                                                     sb_MenuHTML.AppendLine("<li data-restrict='N' data-url='../EMR/TeatmentSummaryPrint.aspx?VisitNo=" & drOPCount("VisitSlNo") & "&DoCode=" & drOPCount("DoCode") & "&pt_no=" & HtmlAttr(Request("Pt_No")) _
                                                                                  & "&VisitDateTime=" & If(IsDBNull(drOPCount("VisitDateTime")) = False, genFun.GetDateString(drOPCount("VisitDateTime"), "dd/MM/yyyy hh:mm:ss tt"), "") & "&VisitDate=" & If(IsDBNull(drOPCount("VisitDateTime")) = False, genFun.GetDateString(drOPCount("VisitDateTime"), "dd/MM/yyyy"), "") & "&opn_key=" & dt_OP.Rows(0)("OPN_KEY") & "&mode=PR&" & str_op_val & "'>")
                                                                 Else
@@ -361,14 +361,14 @@ Partial Class PR_PatientRecord
                                                 sb.AppendLine("<li data-url='../DynSave.aspx?FormCode=" & dr_Ck("Ck_Code") & "&serial=" & Ck_MultiDt.Rows(0)("ICN_SLNO") & "&pt_no=" & HtmlAttr(Request("Pt_No")) & "&VisitNo=" & Ck_MultiDt.Rows(0)("ip_no") & "&docode=" & HtmlAttr(Request("docode")) & "&Callfrom=PR&Conn=ORA" & str_Param & "' >")
                                                 ' vbProperCase capitalises each word. Example:
                                                 ' "BLOOD CHECK" is shown as "Blood Check".
-                                                sb.AppendLine("<div class='divThird'><img src='../img/EMRPlus.png' class='ClsExpand ClsPrPlus' /><div class='divSelect'></div><label class='ClsName' style='font-size: 14px;'>" & StrConv(dr_Ck("CKS_NAME").ToString(), vbProperCase) & "<label></div>")
+                                                sb.AppendLine("<div class='divThird'><img src='../img/EMRPlus.png' class='ClsExpand ClsPrPlus' /><div class='divSelect'></div><label class='ClsName' style='font-size: 14px;'>" & StrConv(dr_Ck("CKS_NAME").ToString(), vbProperCase) & "</label></div>")
                                                 sb.AppendLine("<ul class='MenuFourth'>")
                                             Else
                                                 sb.AppendLine("<li>")
-                                                sb.AppendLine("<div class='divThird'><img src='../img/EMRPlus.png' class='ClsExpand ClsPrPlus' /><div class='divSelect'></div><label class='ClsName' style='font-size: 14px;'>" & StrConv(dr_Ck("CKS_NAME").ToString(), vbProperCase) & "<label></div>")
+                                                sb.AppendLine("<div class='divThird'><img src='../img/EMRPlus.png' class='ClsExpand ClsPrPlus' /><div class='divSelect'></div><label class='ClsName' style='font-size: 14px;'>" & StrConv(dr_Ck("CKS_NAME").ToString(), vbProperCase) & "</label></div>")
                                                 sb.AppendLine("<ul class='MenuFourth'>")
                                                 For Each dr_Ck_MultiDt As DataRow In Ck_MultiDt.Select
-                                                    sb.AppendLine("<li data-url='../DynSave.aspx?FormCode=" & dr_Ck("Ck_Code") & "&serial=" & dr_Ck_MultiDt("ICN_SLNO") & "&pt_no=" & HtmlAttr(Request("Pt_No")) & "&VisitNo=" & Ck_MultiDt.Rows(0)("VSC_SLNO") & "&docode=" & HtmlAttr(Request("docode")) & "&Callfrom=PR&Conn=ORA" & str_Param & "' ><div class='divSelect'></div>")
+                                                    sb.AppendLine("<li data-url='../DynSave.aspx?FormCode=" & dr_Ck("Ck_Code") & "&serial=" & dr_Ck_MultiDt("ICN_SLNO") & "&pt_no=" & HtmlAttr(Request("Pt_No")) & "&VisitNo=" & dr_Ck_MultiDt("VSC_SLNO") & "&docode=" & HtmlAttr(Request("docode")) & "&Callfrom=PR&Conn=ORA" & str_Param & "' ><div class='divSelect'></div>")
                                                     sb.AppendLine(genFun.GetDateString(dr_Ck_MultiDt("ICD_ENTDATE"), "dd/MM/yyyy hh:mm:ss tt"))
                                                     sb.AppendLine("</li>")
                                                 Next
@@ -461,12 +461,12 @@ Partial Class PR_PatientRecord
                                         ' order, once per admission.
                                         dr_Menu_Results = dt.Select("MenuName='Admission Record'")
                                         For Each dr As DataRow In dr_Menu_Results
-                                            str_Param = dt.Select("MenuName='" & arg & "'").FirstOrDefault.Item("EMC_PARAM") & ""
+                                            str_subMenuAccessTS = dt.Select("MenuName='" & arg & "'").FirstOrDefault.Item("EMC_PARAM") & ""
                                             ' The submenu's EDC_PARAM is looked up by SubMenuName
                                             ' over the whole of dt, not just Admission Record. If
                                             ' two menus share a submenu name, the first row in dt
                                             ' supplies it.
-                                            str_subMenuAccessTS = str_Param & dt.Select("SubMenuName='" & dr("SubMenuName").ToString & "'").FirstOrDefault.Item("EDC_PARAM") & ""
+                                            str_subMenuAccessTS = str_subMenuAccessTS & dt.Select("SubMenuName='" & dr("SubMenuName").ToString & "'").FirstOrDefault.Item("EDC_PARAM") & ""
                                             ' Submenu names here are compared as stored, without
                                             ' the upper-casing used for top-level menu names. A
                                             ' submenu whose stored name differs from these labels
@@ -824,11 +824,9 @@ Partial Class PR_PatientRecord
                                         sb_MenuHTML.AppendLine("<div class='divSecond' data-url='../EMR/IPDischargeSummary.aspx?IpNo=" & dr("ip_no") & "&pt_no=" & dr("PatientID") & "&DsSlno=" & dr("Ds_Slno") & "" & str_Param & "'><div class='divSelect'></div>" _
                                                           & genFun.GetDateString(dr("ADMISSIONDATE"), "dd MMM yyyy") & " <span style='font-size: 10px;color: #80BE68;padding: 2px;' title='Dr." & dr("DoctorName") & "'>Dr." & dr("DoctorName") & "</span></div>")
                                         sb_MenuHTML.AppendLine("<ul class='MenuThird'>")
-                                        ' Children are matched on the admitting doctor code, not
-                                        ' on ip_no. Example: two admissions under doctor D1, each
-                                        ' with a D2 summary, list both D2 summaries under each D1
-                                        ' entry.
-                                        For Each dr_ds As DataRow In dt_DisSummary.Select("DischargeDoCode<>IPADMISSDoCode and IPADMISSDoCode='" & dr("IPADMISSDoCode") & "'")
+                                        ' Children are the other doctors' summaries of the same
+                                        ' admission.
+                                        For Each dr_ds As DataRow In dt_DisSummary.Select("DischargeDoCode<>IPADMISSDoCode and IPADMISSDoCode='" & dr("IPADMISSDoCode") & "' and ip_no='" & dr("ip_no") & "'")
                                             sb_MenuHTML.AppendLine("<li data-url='../EMR/IPDischargeSummary.aspx?IpNo=" & dr("ip_no") & "&pt_no=" & dr("PatientID") & "&DsSlno=" & dr_ds("Ds_Slno") & "" & str_Param & "'>")
                                             If Not IsDBNull(dr_ds("Trd_date")) Then
                                                 sb_MenuHTML.AppendLine("<div class='divThird'><div class='divSelect'></div>" & "Transfer - " & genFun.GetDateString(dr_ds("Trd_date"), "dd MMM") & " <span style='font-size: 10px;color: #80BE68;padding: 2px;' title='Dr." & dr_ds("DoctorName") & "'>Dr." & dr_ds("DoctorName") & "</span></div>")
@@ -1223,7 +1221,7 @@ Partial Class PR_PatientRecord
             Else 'Chronological order
                 ' Chronological order is built by Load_chronologicalorder instead of the menu
                 ' cases above.
-                sb_MenuHTML = sb_MenuHTML.AppendLine(Load_chronologicalorder())
+                sb_MenuHTML = sb_MenuHTML.Append(Load_chronologicalorder())
                 If sb_MenuHTML.ToString <> "" Then
                     menuContainer.InnerHtml = sb_MenuHTML.ToString
                 Else

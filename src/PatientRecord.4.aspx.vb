@@ -68,7 +68,7 @@ Partial Class PR_PatientRecord
 
         If (Not IsPostBack) Then
             Dim obj As New GenFunction
-            If Request("PRSERVICE") = "Y" Then
+            If Request("PRSERVICE") = "Y" AndAlso Request.IsLocal Then
                 Session("UserCode") = "PRSERVICE"
             Else
                 obj.CheckSession()

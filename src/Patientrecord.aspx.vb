@@ -54,6 +54,7 @@ Partial Public Class PR_PatientRecord
                 ' as "John Smith".
                 lblPatientName.InnerText = StrConv(dt.Rows(0)("PTC_PTNAME"), Global.Microsoft.VisualBasic.VbStrConv.ProperCase)
                 lblname.InnerText = StrConv(dt.Rows(0)("PTC_PTNAME"), Global.Microsoft.VisualBasic.VbStrConv.ProperCase)
+                strAge = objGen.GetDateString(dt.Rows(0)("PTD_DOB"), "dd/MM/yyyy")
                 lblPatientDob.InnerText = strAge
                 lblVisitDate.InnerText = Request.Item("VisitDate")
                 ' This is a plain string comparison against today as dd/MM/yyyy. Any other date,

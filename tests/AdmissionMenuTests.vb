@@ -68,6 +68,27 @@ Public Class AdmissionMenuTests
     End Sub
 
     <Fact>
+    Public Sub EachAdmissionNestsOnlyItsOwnOtherDoctorsSummaries()
+        Dim db As New ClassDbFunctions()
+        Try
+            db.ExecuteNonQuery("INSERT INTO patient (pt_no, ptc_ptname) VALUES ('PT3009', 'MARIA DAS')")
+            db.ExecuteNonQuery("INSERT INTO admission VALUES ('IP3091', 'PT3009', 'D1', now() - interval '90 days', now() - interval '85 days')," &
+                " ('IP3092', 'PT3009', 'D1', now() - interval '30 days', now() - interval '25 days')")
+            db.ExecuteNonQuery("INSERT INTO discharge_summary (ds_slno, ip_no, pt_no, do_code, ds_date) VALUES (3091, 'IP3091', 'PT3009', 'D1', now())," &
+                " (3092, 'IP3091', 'PT3009', 'D2', now()), (3093, 'IP3092', 'PT3009', 'D1', now()), (3094, 'IP3092', 'PT3009', 'D31', now())")
+            Dim client As New PageClient
+            client.SignIn("U1", PageClient.RecordUrl("PT3009"))
+            Dim children = Regex.Matches(client.Html, "<li data-url='../EMR/IPDischargeSummary.aspx\?IpNo=(\w+)&pt_no=PT3009&DsSlno=(\d+)").
+                Cast(Of Match).Select(Function(m) m.Groups(1).Value & " " & m.Groups(2).Value)
+            Assert.Equal({"IP3092 3094", "IP3091 3092"}, children)
+        Finally
+            db.ExecuteNonQuery("DELETE FROM discharge_summary WHERE pt_no = 'PT3009'")
+            db.ExecuteNonQuery("DELETE FROM admission WHERE pt_no = 'PT3009'")
+            db.ExecuteNonQuery("DELETE FROM patient WHERE pt_no = 'PT3009'")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DoctorsProgressNotesAreLabelledTransferredOrReferred()
         Dim notes = Regex.Matches(Admission("IP3001"), "data-opnkey='(\d+)' ><div class='divSelect'></div>\n([^\n]*)\n").
             Cast(Of Match).Select(Function(m) m.Groups(1).Value & " " & Regex.Replace(m.Groups(2).Value, "\d\d/\d\d/\d{4}", "date"))

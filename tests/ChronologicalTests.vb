@@ -2,14 +2,21 @@ Imports System.Text.RegularExpressions
 
 ''' <summary>The chronological menu (drpMenuOrder "O") and the relative-date headings of its entries.</summary>
 Public Class ChronologicalTests
+    ''' <summary>Switches the patient's record to chronological order; gives the page and its list.</summary>
+    Private Shared Function Chronology(ByVal client As PageClient, ByVal ptNo As String, ByRef list As String) As String
+        client.SignIn("U1", PageClient.RecordUrl(ptNo))
+        Dim html As String = client.PostBack("drpMenuOrder", New Dictionary(Of String, String) From {{"drpMenuOrder", "O"}})
+        Dim start As Integer = html.IndexOf("id='ulchronology'")
+        list = html.Substring(start, html.IndexOf("</ul></div>", start) - start)
+        Return html
+    End Function
+
     <Fact>
     Public Sub ChronologicalOrderListsEveryRecordUnderDateHeadingsAndCategoryBringsTheMenuBack()
         Dim client As New PageClient()
-        client.SignIn("U1", PageClient.RecordUrl("PT5001"))
-        Dim html As String = client.PostBack("drpMenuOrder", New Dictionary(Of String, String) From {{"drpMenuOrder", "O"}})
+        Dim list As String = Nothing
+        Dim html As String = Chronology(client, "PT5001", list)
         Assert.Contains("$('#menuContainer').addClass('menuContainerchronological');$('#divCheck').hide();", html)
-        Dim start As Integer = html.IndexOf("id='ulchronology'")
-        Dim list As String = html.Substring(start, html.IndexOf("</ul></div>", start) - start)
         ' PT5001's 22 records, each an entry, and an Admission entry for each of its two admissions.
         Assert.Equal(24, Regex.Matches(list, "<li ").Count)
         Dim headings = Regex.Matches(list, "font-weight:bold;'>([^<]+)</div>").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
@@ -30,6 +37,28 @@ Public Class ChronologicalTests
         Assert.DoesNotContain("id='ulchronology'", html)
         Assert.Contains("<div id='divPrMenu'", html)
         Assert.Contains("$('#menuContainer').removeClass('menuContainerchronological');  $('#divprevnext').hide();$('#divCheck').show();", html)
+    End Sub
+
+    <Fact>
+    Public Sub AnOpenAdmissionWithTheOldestRowsGetsItsAdmissionEntryAndStoredNamesShowAsText()
+        Dim db As New ClassDbFunctions()
+        Try
+            db.ExecuteNonQuery("INSERT INTO patient (pt_no, ptc_ptname) VALUES ('PT5002', 'ANNA JOHN')")
+            db.ExecuteNonQuery("INSERT INTO admission VALUES ('IP5003', 'PT5002', 'D1', now() - interval '2 days', NULL)")
+            db.ExecuteNonQuery("INSERT INTO dynamic_page (edn_type, edc_repkey) VALUES ('DP52', 'Sepsis <b>Bundle</b>')")
+            db.ExecuteNonQuery("INSERT INTO dynamic_page_data (edn_type, pt_no, hocode, opip, ip_no, do_code, dfd_date, usc_name)" &
+                " VALUES ('DP52', 'PT5002', 'H1', 'IP', 'IP5003', 'D1', now() - interval '1 day', 'NURSE <i>RIYA</i>')")
+            Dim list As String = Nothing
+            Chronology(New PageClient(), "PT5002", list)
+            Assert.Contains("FormName=Admission&pt_no=PT5002&ip_no=IP5003", list)
+            Assert.Contains(">Sepsis &lt;b&gt;Bundle&lt;/b&gt;<br/>", list)
+            Assert.Contains("NURSE &lt;i&gt;RIYA&lt;/i&gt;</span>", list)
+        Finally
+            db.ExecuteNonQuery("DELETE FROM dynamic_page_data WHERE pt_no = 'PT5002'")
+            db.ExecuteNonQuery("DELETE FROM dynamic_page WHERE edn_type = 'DP52'")
+            db.ExecuteNonQuery("DELETE FROM admission WHERE pt_no = 'PT5002'")
+            db.ExecuteNonQuery("DELETE FROM patient WHERE pt_no = 'PT5002'")
+        End Try
     End Sub
 
     <Fact>

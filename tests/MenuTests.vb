@@ -86,8 +86,8 @@ Public Class MenuTests
     Public Sub FormsLinkSingleEntryChecklistsDirectlyAndGiveEachSavedPageItsHeading()
         Dim forms As String = Regex.Match(pages.Category, "<label class='ClsName'>Forms</label>[\s\S]*?(?=class='divFirst')").Value
         ' Single entry: the heading links the entry and its list stays empty; multi entry: one item each.
-        Assert.Matches("<li data-url='../DynSave.aspx\?FormCode=CK21&serial=\d+[^\n]*\n[^\n]*Fall Risk Checklist<label></div>\n<ul class='MenuFourth'>\n</ul>", forms)
-        Assert.Matches("<li>\n[^\n]*Blood Transfusion Check<label></div>\n<ul class='MenuFourth'>\n(<li data-url='../DynSave.aspx\?FormCode=CK22[^\n]*\n[^\n]*\n</li>\n){2}</ul>", forms)
+        Assert.Matches("<li data-url='../DynSave.aspx\?FormCode=CK21&serial=\d+[^\n]*\n[^\n]*Fall Risk Checklist</label></div>\n<ul class='MenuFourth'>\n</ul>", forms)
+        Assert.Matches("<li>\n[^\n]*Blood Transfusion Check</label></div>\n<ul class='MenuFourth'>\n(<li data-url='../DynSave.aspx\?FormCode=CK22[^\n]*\n[^\n]*\n</li>\n){2}</ul>", forms)
         ' Dynamic pages: two saves of one type give two headings; a tree without its PageStartFor_ row
         ' keeps the previous page's action; a type without a tree keeps an empty list.
         Assert.Equal(2, Regex.Matches(forms, "Wound Assessment<label>").Count)

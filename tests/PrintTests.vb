@@ -40,6 +40,13 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub ADoctorWithoutASignatureLeavesNoSignPlaceholder()
+        Dim text As String = PdfText(New PdfReader(Convert.FromBase64String(Print("""5001"""))))
+        Assert.Contains("Dr. Ravi Kumar", text)
+        Assert.DoesNotContain("[Sign]", text)
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownKeyAnswersNullAndIsLogged()
         Dim probe As String = "?probe=" & Date.Now.Ticks
         Assert.Null(Print("""999999""", probe))
