@@ -2,20 +2,19 @@ Imports System.Text.RegularExpressions
 
 ''' <summary>The chronological menu (drpMenuOrder "O") and the relative-date headings of its entries.</summary>
 Public Class ChronologicalTests
-    ''' <summary>Switches the patient's record to chronological order; gives the page and its list.</summary>
-    Private Shared Function Chronology(ByVal client As PageClient, ByVal ptNo As String, ByRef list As String) As String
+    ''' <summary>Switches the patient's record to chronological order; gives its list (the page stays in client.Html).</summary>
+    Private Shared Function Chronology(ByVal client As PageClient, ByVal ptNo As String) As String
         client.SignIn("U1", PageClient.RecordUrl(ptNo))
         Dim html As String = client.PostBack("drpMenuOrder", New Dictionary(Of String, String) From {{"drpMenuOrder", "O"}})
         Dim start As Integer = html.IndexOf("id='ulchronology'")
-        list = html.Substring(start, html.IndexOf("</ul></div>", start) - start)
-        Return html
+        Return html.Substring(start, html.IndexOf("</ul></div>", start) - start)
     End Function
 
     <Fact>
     Public Sub ChronologicalOrderListsEveryRecordUnderDateHeadingsAndCategoryBringsTheMenuBack()
         Dim client As New PageClient()
-        Dim list As String = Nothing
-        Dim html As String = Chronology(client, "PT5001", list)
+        Dim list As String = Chronology(client, "PT5001")
+        Dim html As String = client.Html
         Assert.Contains("$('#menuContainer').addClass('menuContainerchronological');$('#divCheck').hide();", html)
         ' PT5001's 22 records, each an entry, and an Admission entry for each of its two admissions.
         Assert.Equal(24, Regex.Matches(list, "<li ").Count)
@@ -48,8 +47,7 @@ Public Class ChronologicalTests
             db.ExecuteNonQuery("INSERT INTO dynamic_page (edn_type, edc_repkey) VALUES ('DP52', 'Sepsis <b>Bundle</b>')")
             db.ExecuteNonQuery("INSERT INTO dynamic_page_data (edn_type, pt_no, hocode, opip, ip_no, do_code, dfd_date, usc_name)" &
                 " VALUES ('DP52', 'PT5002', 'H1', 'IP', 'IP5003', 'D1', now() - interval '1 day', 'NURSE <i>RIYA</i>')")
-            Dim list As String = Nothing
-            Chronology(New PageClient(), "PT5002", list)
+            Dim list As String = Chronology(New PageClient(), "PT5002")
             Assert.Contains("FormName=Admission&pt_no=PT5002&ip_no=IP5003", list)
             Assert.Contains(">Sepsis &lt;b&gt;Bundle&lt;/b&gt;<br/>", list)
             Assert.Contains("NURSE &lt;i&gt;RIYA&lt;/i&gt;</span>", list)
