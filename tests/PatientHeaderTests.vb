@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports System.Web
 
-''' <summary>Issue 3: the record's header, allergies, print rights, fixed panels, session and Back.</summary>
+''' <summary>The record's header, allergies, print rights, fixed panels, session and Back.</summary>
 Public Class PatientHeaderTests
 
     ''' <summary>A client signed in as the user, on the patient's record.</summary>

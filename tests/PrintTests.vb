@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Web.Script.Serialization
 Imports iTextSharp.text.pdf
 
-''' <summary>Issue 6: printing the selected OP records as one PDF, and the page's public PDF helpers.</summary>
+''' <summary>Printing the selected OP records as one PDF, and the page's public PDF helpers.</summary>
 Public Class PrintTests
 
     ''' <summary>Posts the keys to the page method as the page's script does; gives the answer's "d".</summary>
