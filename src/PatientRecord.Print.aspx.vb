@@ -37,7 +37,7 @@ Partial Class PR_PatientRecord
             Dim objDoctorSettingsDto As New DoctorSettingsDto()
             Dim objHospitalSettingsDto As New HospitalSettingsDto()
             Dim objPDFGenerator As New Cylaza.Sysatro.PdfGenerator.PDFGenerator
-            Dim lstFileNames As New List(Of System.[Byte]())
+            Dim lstPdfs As New List(Of System.[Byte]())
             path = System.Web.HttpContext.Current.Server.MapPath("~") + "\Documents\Temp\"
             For i As Integer = 0 To sOpnkey.Length - 1
                 objOpConsultDto = objOpConsultBll.GetOpConsultation(sOpnkey(i))
@@ -284,7 +284,7 @@ Partial Class PR_PatientRecord
                 objPDFGenerator.SourceHtmlString = RespStr
                 Dim pdfBytes() As Byte = objPDFGenerator.GeneratePdfDocumentAsByte(False)
                 If Not IsNothing(pdfBytes) Then
-                    lstFileNames.Add(pdfBytes)
+                    lstPdfs.Add(pdfBytes)
                 End If
                 Dim objresult As ArrayList = New ArrayList()
                 Dim objressult As New PatientRecordDto
@@ -305,7 +305,7 @@ Partial Class PR_PatientRecord
                 Dim js As New System.Web.Script.Serialization.JavaScriptSerializer()
                 System.Web.HttpContext.Current.Session("PrData") = js.Serialize(objresult)
             Next
-            mergedPdf = objPDFGenerator.MergePDFs(lstFileNames)
+            mergedPdf = objPDFGenerator.MergePDFs(lstPdfs)
             If Not IsNothing(mergedPdf) Then
                 System.Web.HttpContext.Current.Session.Remove("PrData")
                 Return Convert.ToBase64String(mergedPdf)
